@@ -32,11 +32,11 @@ Partial Public Class MainWindow
     Public appl = My.Application.Info.ProductName
     Public VerClient As String
     Public VerSystem As String
-    Public Shared appPath As String = Path.Combine(Directory.GetCurrentDirectory())
+    Public Shared appPath As String = IO.Path.Combine(Directory.GetCurrentDirectory())
     ''' <summary>
     ''' One service client is shared by every window for the process lifetime.
     ''' </summary>
-    Public Shared proxy As New ZALVIZOServiceReference.ZALVIZOServiceClient
+    Public Shared proxy As New OFIServiceReference.OFIServiceClient
     ''' <summary>
     ''' Identity sent with every server call; it is set from Windows or by the login dialog.
     ''' </summary>
@@ -56,7 +56,7 @@ Partial Public Class MainWindow
         xmlDP.XPath = "//Menus/Menu"
 
         ' Resolved against the current directory, which may differ from the executable's folder.
-        xmlDP.Source = New Uri(Path.Combine(Directory.GetCurrentDirectory, "MenuZALVIZO.xml"))
+        xmlDP.Source = New Uri(IO.Path.Combine(Directory.GetCurrentDirectory, "MenuZALVIZO.xml"))
         Dim b1 As New Binding()
         b1.Source = xmlDP
         Menu1.SetBinding(ItemsControl.ItemsSourceProperty, b1)

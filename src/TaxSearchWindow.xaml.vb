@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Partial Public Class TaxSearchWindow
 
     Public prior As Byte = MainWindow.prior
-    Dim proxy As New ZALVIZOServiceReference.ZALVIZOServiceClient
+    Dim proxy As New OFIServiceReference.OFIServiceClient
     Dim IKODNBRM As String
     Dim NazivIKODNBRM As String
 

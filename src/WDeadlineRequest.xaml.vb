@@ -96,7 +96,7 @@ Public Class DeadlineRequestWindow
             If (Not (e.Row.DataContext Is Nothing)) Then
                 ' The status is read by position, so row colouring depends on SelDL(2) keeping its
                 ' column order.
-                If Left(rowview.Row(6).ToString, 1) = "1" Then
+                If Strings.Left(rowview.Row(6).ToString, 1) = "1" Then
                     e.Row.Background = Brushes.CadetBlue
                 Else
                     e.Row.Background = Brushes.IndianRed

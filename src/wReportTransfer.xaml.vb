@@ -101,7 +101,7 @@ Public Class ReportTransferWindow
             ' Drops the first 12 and the last 13 characters, which are exactly "<NewDataSet>" and
             ' "</NewDataSet>"; a DataSet with any other name would lose or keep wrong characters
             ' here.
-            _reportXml = Mid(Left(_reportXml, Len(_reportXml) - 13), 13)
+            _reportXml = Mid(Strings.Left(_reportXml, Len(_reportXml) - 13), 13)
             ' The rows are re-wrapped in an xmlDataSet root with Id="Data", and this string is
             ' what gets signed and sent.
             _reportXml = "<xmlDataSet Id=""Data"">" + _reportXml
