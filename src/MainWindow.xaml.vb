@@ -164,7 +164,7 @@ Partial Public Class MainWindow
                 wVer.Show()
             ElseIf str = "wVerMsg" Then
                 Dim wVer = New VersionMessageWindow(Me, VerClient, VerSystem)
-                wVer.Show()
+                wVer.ShowDialog()
             Else
                 ' convert string to Type
                 Dim objType As Type = Type.[GetType](className & "." & str)
