@@ -17,7 +17,7 @@ Public Class VersionCheckWindow
     End Sub
 
     Private Sub Window_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded
-        MessageLabel.Content = "Верзијата на " & "NorbeVio" & " (" & verClient & "), последната верзија на " & "OFI системот" & " (" & verSystem & ")."
+        MessageLabel.Content = "Верзијата на " & "NorbeVio" & " е " & verClient & ", а на " & "OFI системот" & " " & verSystem & "."
     End Sub
 
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnUpdate.Click
