@@ -3,7 +3,6 @@
 ''' the system's.
 ''' </summary>
 Public Class VersionCheckWindow
-    Dim callerWindow As Window
     Public verClient As String = ""
     Public verSystem As String = ""
 
@@ -11,7 +10,6 @@ Public Class VersionCheckWindow
         ' This call is required by the designer.
         InitializeComponent()
 
-        Me.callerWindow = callerWindow
         verClient = _verClient
         verSystem = _verSystem
     End Sub
