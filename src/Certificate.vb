@@ -27,9 +27,9 @@ Public Class Certificate
     ''' </summary>
     Public Sub New(ByVal originator As String)
         Dim S1 As String
-        ' Splits on every comma, so a value that itself contains a comma is cut into separate
-        ' parts.
-        Dim s2() As String = originator.Split(",")
+        ' Splits only at a comma that a key and "=" follow, so a value that itself contains a
+        ' comma stays whole.
+        Dim s2() As String = Text.RegularExpressions.Regex.Split(originator, ",(?=\s*[\w.]+=)")
         Dim ss2 As String
 
         _originator = originator
@@ -77,7 +77,7 @@ Public Class Certificate
     ''' </summary>
     Public Sub New(ByVal issuer As String, ByVal originator As String)
         Dim S1 As String
-        Dim s2() As String = originator.Split(",")
+        Dim s2() As String = Text.RegularExpressions.Regex.Split(originator, ",(?=\s*[\w.]+=)")
         Dim ss2 As String
 
         _originator = originator

@@ -40,6 +40,17 @@ Public Class CertificateTests
     End Sub
 
     <Fact>
+    Public Sub CommaInsideAValueStaysInThatValue()
+        Const commaSubject As String = "CN=Petrova, Ana, O=Bank, Inc., SERIALNUMBER=123, E=ana@bank.example"
+
+        Dim cert As New Certificate(commaSubject)
+        Assert.Equal("Petrova, Ana", cert.imeprezime)
+        Assert.Equal("Bank, Inc.", cert.Organization)
+        Assert.False(cert.CertError)
+        Assert.Equal("Bank, Inc.", New Certificate("CN=Issuing CA", commaSubject).Organization)
+    End Sub
+
+    <Fact>
     Public Sub UnknownKeyIsNoErrorOnceTheRequiredKeysStand()
         Assert.False(New Certificate("L=Skopje, CN=Ana, SERIALNUMBER=123, E=ana@bank.example").CertError)
     End Sub
