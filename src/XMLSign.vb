@@ -31,7 +31,7 @@ Public Class XMLSign
                     Throw New Exception(("Непознат certificate store."))
             End Select
             ' OpenExistingOnly means a missing store raises an error instead of being created.
-            st.Open(OpenFlags.ReadWrite Or OpenFlags.OpenExistingOnly)
+            st.Open(OpenFlags.ReadOnly Or OpenFlags.OpenExistingOnly)
 
             ' In VB, Nothing compares equal to "", so a null name also opens the picker.
             If defCert <> "" Then
@@ -43,17 +43,19 @@ Public Class XMLSign
                     If findRes.Count = 0 Then
                         Throw New Exception("Не постои " & defaultCert & " во " & storeToOpen)
                     End If
+                    cert = Nothing
                     For index = 0 To findRes.Count - 1
 
-                        ' The extension is looked up by its friendly name.
-                        Dim useKey As X509KeyUsageExtension = DirectCast(findRes(index).Extensions("Key usage"), X509KeyUsageExtension)
-                        ' Only a key usage exactly equal to DigitalSignature matches; a
-                        ' certificate carrying extra usage flags is skipped.
-                        If useKey.KeyUsages = X509KeyUsageFlags.DigitalSignature Then
+                        ' The extension is looked up by its OID, which no system language changes.
+                        Dim useKey As X509KeyUsageExtension = DirectCast(findRes(index).Extensions("2.5.29.15"), X509KeyUsageExtension)
+                        ' A key usage that includes DigitalSignature matches, whatever other flags
+                        ' it carries; a certificate without the extension is skipped.
+                        If useKey IsNot Nothing AndAlso (useKey.KeyUsages And X509KeyUsageFlags.DigitalSignature) = X509KeyUsageFlags.DigitalSignature Then
                             cert = findRes(index)
                             Exit For
                         End If
                     Next
+                    If cert Is Nothing Then Throw New Exception("Не постои " & defaultCert & " во " & storeToOpen)
                 Catch ex As Exception
                     Throw ex
                 End Try
