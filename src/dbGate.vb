@@ -340,12 +340,13 @@ Public Class dbGate
             ' goes to tableName1.
             objDataAdapter.Fill(objDataSet, tableName)
 
-            ' On success the shared connection stays open; only the error path closes it.
+            ' The dataset holds the rows, so the shared connection is closed on success too.
             Return objDataSet
         Catch ex As System.Exception
             If True Then objCommand.Connection.Close()
             Throw ex
         Finally
+            If True Then objCommand.Connection.Close()
             If Not objDataAdapter Is Nothing Then
                 objDataAdapter.Dispose()
             End If
@@ -496,10 +497,8 @@ Public Class dbGate
         objCommand.Connection = Me.dbConnection
 
         Try
-            ' This opens unconditionally, unlike the other methods. If the shared connection
-            ' is already open, for example under an unclosed reader or after ExecDataSet, Open
-            ' throws InvalidOperationException.
-            objCommand.Connection.Open()
+            ' Like the other methods, this opens the shared connection only when it is not open.
+            If objCommand.Connection.State <> ConnectionState.Open Then objCommand.Connection.Open()
             If objValues.Length = 0 Then
                 ' You got any params for SP?
             Else
@@ -557,6 +556,7 @@ Public Class dbGate
             AddParametersDefUpdate(cmdUpdItem)
 
         Catch ex As System.Exception
+            If True Then cmdUpdItem.Connection.Close()
             Throw ex
         End Try
 
@@ -601,7 +601,7 @@ Public Class dbGate
             If disconected = True Then
                 ' Fill reads procSel within the same transaction into the strItem table before
                 ' the changes are gathered.
-                daItem.Fill(ds, _tableName)
+                daItem.Fill(ds, "Table")
                 Dim changedrows As New DataSet
                 changedrows = ds.GetChanges
 
@@ -626,7 +626,7 @@ Public Class dbGate
                 End If
 
             Else
-                daItem.Update(ds.GetChanges)
+                If Not (ds.GetChanges Is Nothing) Then daItem.Update(ds.GetChanges)
                 ds.AcceptChanges()
             End If
             ' This follows the same rule as ExecNonQuery: both files are written only when all
@@ -638,16 +638,16 @@ Public Class dbGate
             End If
             myTrans.Commit()
         Catch ex As System.Exception
-            myTrans.Rollback()
+            If Not myTrans Is Nothing Then myTrans.Rollback()
             If True Then cmdUpdItem.Connection.Close()
-            daItem.Dispose()
+            If Not daItem Is Nothing Then daItem.Dispose()
             cmdInsItem.Dispose()
             cmdDelItem.Dispose()
             cmdUpdItem.Dispose()
             Throw ex
         Finally
             If True Then cmdUpdItem.Connection.Close()
-            daItem.Dispose()
+            If Not daItem Is Nothing Then daItem.Dispose()
             cmdInsItem.Dispose()
             cmdDelItem.Dispose()
             cmdUpdItem.Dispose()
@@ -789,6 +789,7 @@ Public Class dbGate
             AddParametersDefUpdate(cmdUpdItem3)
 
         Catch ex As System.Exception
+            If True Then cmdUpdItem.Connection.Close()
             Throw ex
         End Try
 
@@ -899,10 +900,10 @@ Public Class dbGate
 
             If disconected = True Then
 
-                daItem.Fill(ds, _tableName)
-                daItem1.Fill(ds1, _tableName1)
-                daItem2.Fill(ds2, _tableName2)
-                daItem3.Fill(ds3, _tableName3)
+                daItem.Fill(ds, "Table")
+                daItem1.Fill(ds1, "Table")
+                daItem2.Fill(ds2, "Table")
+                daItem3.Fill(ds3, "Table")
 
                 Dim changedrows As New DataSet
                 changedrows = ds.GetChanges
@@ -968,10 +969,10 @@ Public Class dbGate
                     ds3.AcceptChanges()
                 End If
             Else
-                daItem.Update(ds.GetChanges)
-                daItem1.Update(ds1.GetChanges)
-                daItem2.Update(ds2.GetChanges)
-                daItem3.Update(ds3.GetChanges)
+                If Not (ds.GetChanges Is Nothing) Then daItem.Update(ds.GetChanges)
+                If Not (ds1.GetChanges Is Nothing) Then daItem1.Update(ds1.GetChanges)
+                If Not (ds2.GetChanges Is Nothing) Then daItem2.Update(ds2.GetChanges)
+                If Not (ds3.GetChanges Is Nothing) Then daItem3.Update(ds3.GetChanges)
 
                 ds.AcceptChanges()
                 ds1.AcceptChanges()
@@ -984,11 +985,11 @@ Public Class dbGate
             End If
             myTrans.Commit()
         Catch ex As System.Exception
-            myTrans.Rollback()
+            If Not myTrans Is Nothing Then myTrans.Rollback()
             Throw ex
         Finally
             If True Then cmdUpdItem.Connection.Close()
-            daItem.Dispose()
+            If Not daItem Is Nothing Then daItem.Dispose()
             cmdInsItem.Dispose()
             cmdDelItem.Dispose()
             cmdUpdItem.Dispose()
@@ -1001,9 +1002,9 @@ Public Class dbGate
             ' FileMode.Create replaces an existing file of that name. The text is written as
             ' given, in UTF-8 without a byte order mark, which is the StreamWriter default.
             Dim myFile As New System.IO.FileStream(pFileName, System.IO.FileMode.Create, IO.FileAccess.Write)
-            Dim myWriter As New System.IO.StreamWriter(myFile)
-            myWriter.Write(content)
-            myWriter.Close()
+            Using myWriter As New System.IO.StreamWriter(myFile)
+                myWriter.Write(content)
+            End Using
         Catch ex As Exception
             ' The new exception keeps the original message and carries the original exception
             ' as InnerException.
