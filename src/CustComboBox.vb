@@ -1,5 +1,5 @@
-<System.Windows.Markup.ContentProperty("Columns")>
-<System.ComponentModel.DefaultProperty("Columns")> _
+<System.Windows.Markup.ContentProperty("P_Columns")>
+<System.ComponentModel.DefaultProperty("P_Columns")> _
 Public Class CustComboBox
     Inherits System.Windows.Controls.ComboBox
 

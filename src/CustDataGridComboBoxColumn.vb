@@ -1,19 +1,19 @@
-<System.Windows.Markup.ContentProperty("Columns")>
-<System.ComponentModel.DefaultProperty("Columns")> _
+<System.Windows.Markup.ContentProperty("Columns_CCB")>
+<System.ComponentModel.DefaultProperty("Columns_CCB")> _
 Public Class CustDataGridComboBoxColumn
     Inherits System.Windows.Controls.DataGridComboBoxColumn
 
     Dim columns_DG As System.Collections.ObjectModel.ObservableCollection(Of String)
     ''' <summary>
-    ''' This is a field, not a property, so WPF bindings cannot target it. It stays Nothing until a
-    ''' caller assigns a collection.
+    ''' The content property: XAML adds the column's content to this collection, which is
+    ''' created with the column.
     ''' </summary>
     <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content)> _
-    Public Columns_CCB As System.Collections.ObjectModel.ObservableCollection(Of String)
+    Public Property Columns_CCB As New System.Collections.ObjectModel.ObservableCollection(Of String)
     Dim comboBox As CustComboBox
 
     Protected Overrides Sub OnPropertyChanged(ByVal e As System.Windows.DependencyPropertyChangedEventArgs)
-
+        MyBase.OnPropertyChanged(e)
     End Sub
     Protected Overrides Function GenerateEditingElement(ByVal cell As System.Windows.Controls.DataGridCell, ByVal dataItem As Object) As System.Windows.FrameworkElement
 

@@ -19,13 +19,18 @@ Public Class DateValidator
         ' value must not be Nothing, or ToString throws.
         str = value.ToString()
 
-        ' An empty entry gets its own message, separate from the bad-format one.
-        If str.Length = 0 Then
-            Return New ValidationResult(False, " Внесете датум ")
-        ElseIf Not IsDate(str) Then
-            Return New ValidationResult(False, " Внесете датум во формат dd.MM.yyyy ")
-        Else
-            Return New System.Windows.Controls.ValidationResult(True, vbNull)
-        End If
+        ' An empty entry gets its own message, separate from the bad-format one. The old culture
+        ' is put back on every return.
+        Try
+            If str.Length = 0 Then
+                Return New ValidationResult(False, " Внесете датум ")
+            ElseIf Not IsDate(str) Then
+                Return New ValidationResult(False, " Внесете датум во формат dd.MM.yyyy ")
+            Else
+                Return New System.Windows.Controls.ValidationResult(True, Nothing)
+            End If
+        Finally
+            Thread.CurrentThread.CurrentCulture = oldCulture
+        End Try
     End Function
 End Class

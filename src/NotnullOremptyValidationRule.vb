@@ -19,7 +19,7 @@ Public Class NotnullOremptyValidationRule
             ' ErrorMessage is appended to a fixed prefix, so it should name the missing field.
             Return New ValidationResult(False, "Внесете " & m_ErrorMessage)
         Else
-            Return New ValidationResult(True, vbNull)
+            Return New ValidationResult(True, Nothing)
         End If
     End Function
 End Class

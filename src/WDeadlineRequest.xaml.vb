@@ -47,13 +47,13 @@ Public Class DeadlineRequestWindow
                     ' If no permit type is selected, SelectedIndex is -1 and that value is sent.
                     result = proxy.InsDLrequest(lboxInst.SelectedItem(0).ToString(), "OFI1", txtDatumZa.Text, Convert.ToInt16(lboxViddozvola.SelectedIndex), txtZab.Text, UserDetail, e_mail, "OFIadmin@bank.example", "eOFI - Барање за продолжување на рок", "Испратено е ново барање за продолжување на рок од " + UserDetail + " .", originator)
                     ' The grids refresh before the service result is checked, so they update even
-                    ' when the service returns error text. A failed refresh is reported like a
-                    ' failed insert.
+                    ' when the service returns error text. After a failed refresh of a stored
+                    ' request, the service result below is still shown.
                     FillGrid()
                 Catch ex As Exception
                     lblContent.Content = ex.Message
                     lblContent.Foreground = Brushes.Red
-                    Exit Sub
+                    If result Is Nothing Then Exit Sub
                 End Try
 
                 ' The service returns empty text on success and message text otherwise. A Nothing

@@ -62,6 +62,8 @@ Public Class reportOFI1
             'Making Excel visible.
             objApp.Visible = True
         Catch ex As Exception
+            ' The hidden Excel instance is closed before the error goes on.
+            objApp.Quit()
             Throw ex
         Finally
             ' The caller's culture is restored here even when building the sheet fails.

@@ -68,6 +68,9 @@ Partial Public Class DataTransferWindow
                         TabItem2.IsSelected = True
                         btnValidateXML.IsEnabled = True
                         btnSendXML.IsEnabled = False
+                    Else
+                        btnValidateXML.IsEnabled = False
+                        btnSendXML.IsEnabled = False
                     End If
                 Else
                     btnValidateXML.IsEnabled = False
@@ -106,11 +109,12 @@ Partial Public Class DataTransferWindow
                 AddressOf ValidationCallBack
 
             Dim filename As String = txtXML.Text
-            Dim textReader As XmlReader = XmlReader.Create(filename, settings)
+            Using textReader As XmlReader = XmlReader.Create(filename, settings)
 
-            ' This loop is required. Otherwise, the validation event never fires.
-            Do While textReader.Read()
-            Loop
+                ' This loop is required. Otherwise, the validation event never fires.
+                Do While textReader.Read()
+                Loop
+            End Using
             Return True
         Catch ex As Exception
             ex.Message.ToString()
@@ -223,7 +227,7 @@ Partial Public Class DataTransferWindow
 
             Return True
         Catch ex1 As System.ServiceModel.ProtocolException
-            lblStatus.Content = ex1.InnerException.Message
+            lblStatus.Content = If(ex1.InnerException, ex1).Message
             lblStatus.Foreground = System.Windows.Media.Brushes.Red
         Catch ex As Exception
             lblStatus.Content = ex.Message
@@ -301,7 +305,7 @@ Partial Public Class DataTransferWindow
         Catch ex As System.ServiceModel.ProtocolException
             lblStatus.Content = "Датотеката НЕ е пренесена."
             lblStatus.Foreground = System.Windows.Media.Brushes.Red
-            lblStatus.Content &= ex.InnerException.Message
+            lblStatus.Content &= If(ex.InnerException, ex).Message
             Return
         Catch ex As Exception
             lblStatus.Content = "Датотеката НЕ е пренесена." & ex.Message

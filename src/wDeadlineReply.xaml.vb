@@ -80,6 +80,10 @@ Public Class DeadlineReplyWindow : Inherits System.Windows.Window
                 dozvola = "не е одобрено поради " + tbZabNORVANIA.Text + " ."
             ElseIf lboxStat.SelectedIndex = 1 Then
                 dozvola = "е одобрено до " + txtDatumDozvolaDo.Text + "."
+            Else
+                lblContent.Content = "Одберете одлука"
+                lblContent.Foreground = Brushes.Red
+                Exit Sub
             End If
 
 

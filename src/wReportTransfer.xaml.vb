@@ -52,9 +52,14 @@ Public Class ReportTransferWindow
     End Sub
 
     Private Sub btnSignRpt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSignRpt.Click
-        SignXMLReport()
-        ' SignXMLReport rethrows on failure, so sending stays disabled unless signing finished.
-        btnSendRpt.IsEnabled = True
+        Try
+            SignXMLReport()
+            ' SignXMLReport rethrows on failure, so sending stays disabled unless signing finished.
+            btnSendRpt.IsEnabled = True
+        Catch ex As Exception
+            lblStatus.Content = ex.Message
+            lblStatus.Foreground = Windows.Media.Brushes.Red
+        End Try
     End Sub
 
     Private Sub btnSendRpt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSendRpt.Click
@@ -92,6 +97,8 @@ Public Class ReportTransferWindow
 
     Sub GenerirajReportOFI1()
         Try
+            ' The report below replaces any signed one, so sending waits for a new signature.
+            btnSendRpt.IsEnabled = False
             Select Case ParamMenu
                 Case 0
                     reportdata = proxy.CheckReportOFI1(InstitutionCode, datum, "OFI1", MainWindow.originator)
@@ -153,7 +160,7 @@ Public Class ReportTransferWindow
         Catch pex As ServiceModel.ProtocolException
             lblStatus.Content = "Извештајот НЕ е пренесен."
             lblStatus.Foreground = Windows.Media.Brushes.Red
-            lblStatus.Content = lblStatus.Content & pex.InnerException.Message
+            lblStatus.Content = lblStatus.Content & If(pex.InnerException, pex).Message
         Catch ex As Exception
             lblStatus.Content = "Извештајот НЕ е пренесен."
             lblStatus.Foreground = Windows.Media.Brushes.Red
@@ -185,7 +192,7 @@ Public Class ReportTransferWindow
                 Return True
             End If
         Catch pex As ServiceModel.ProtocolException
-            lblStatus.Content = pex.InnerException.Message
+            lblStatus.Content = If(pex.InnerException, pex).Message
             lblStatus.Foreground = Windows.Media.Brushes.Red
         Catch ex As Exception
             lblStatus.Content = ex.Message

@@ -47,10 +47,10 @@ Partial Public Class ReportersWindow
             ' institution, which requires a sector in cbSektor.
             If Len(tbIKODNBRM.Text) > 0 Then
                 ' Besides the edited fields, the values loaded from the selected row are passed:
-                ' column 8 and DatOd/DatDo. This lets the server find the record even when
-                ' reporter or dates were changed in the form. An institution row must still be
-                ' selected.
-                MainWindow.proxy.UpdInst(tbIKODNBRM.Text, tbMAtbBrOFI.Text, tbNaziv.Text, tbAdresa.Text, tbKonLice.Text, tbEMail.Text, tbTel.Text, tbDrustvoUprav.Text, tbIzvestuvac.Text, tbDatumOd.Text, tbDatumDo.Text, tbIKODNBRM.Text, dg.SelectedItem(8).ToString, DatOd, DatDo, MainWindow.originator)
+                ' IKODNBRMtemp, column 8 and DatOd/DatDo. This lets the server find the record
+                ' even when ИКОД, reporter or dates were changed in the form. An institution row
+                ' must still be selected.
+                MainWindow.proxy.UpdInst(tbIKODNBRM.Text, tbMAtbBrOFI.Text, tbNaziv.Text, tbAdresa.Text, tbKonLice.Text, tbEMail.Text, tbTel.Text, tbDrustvoUprav.Text, tbIzvestuvac.Text, tbDatumOd.Text, tbDatumDo.Text, IKODNBRMtemp, dg.SelectedItem(8).ToString, DatOd, DatDo, MainWindow.originator)
             Else
                 MainWindow.proxy.InsInst(cbSektor.SelectedItem("kod").ToString, tbMAtbBrOFI.Text, tbNaziv.Text, tbAdresa.Text, tbKonLice.Text, tbEMail.Text, tbTel.Text, tbDrustvoUprav.Text, tbIzvestuvac.Text, tbDatumOd.Text, tbDatumDo.Text, MainWindow.originator)
             End If

@@ -11,6 +11,13 @@ Public Class Application
     Public Sub New()
         Workbooks = New Workbooks(Me)
     End Sub
+
+    ''' <summary>
+    ''' No Excel process runs behind the stand-in, so quitting only lets the active sheet go.
+    ''' </summary>
+    Public Sub Quit()
+        ActiveSheet = Nothing
+    End Sub
 End Class
 
 Public Class Workbooks
