@@ -72,7 +72,6 @@ Partial Public Class MainWindow
                 originator = currentUser.Name
             Else
                 Dim dlgWIP As New LoginWindow(Me)
-                Dim converter = New DialogResultConverter
                 ' On cancel, a message is shown unless flag is 2, then End stops the process at
                 ' once.
                 If dlgWIP.ShowDialog <> True Then
@@ -97,7 +96,7 @@ Partial Public Class MainWindow
 
                 UserDetail = proxy.GetUserDetail(originator, originator)
 
-                Dim TblInst As New DataTable
+                Dim TblInst As DataTable
                 TblInst = proxy.CheckUserInst(originator)
                 instnaziv = TblInst
                 VerSystem = proxy.GetAppVersion(appl, originator)
@@ -121,7 +120,7 @@ Partial Public Class MainWindow
                     Else
                         Dim wVer = New VersionMessageWindow(Me, VerClient, VerSystem)
 
-                        Dim dlg As Boolean = wVer.ShowDialog()
+                        wVer.ShowDialog()
                         End
                     End If
 

@@ -32,7 +32,7 @@ Partial Public Class ReportOverviewWindow
 
     Private Sub btnShow_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnShow.Click
         If Validation.GetErrors(txtDatum).Count = 0 Then
-            Dim ds1 As New DataSet
+            Dim ds1 As DataSet
             If lboxInst.SelectedIndex = -1 Then
                 Me.lblContent.Content = "Одберете институција"
                 Me.lblContent.Foreground = Brushes.Red

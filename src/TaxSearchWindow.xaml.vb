@@ -35,7 +35,7 @@ Partial Public Class TaxSearchWindow
 
         lblContent.Content = ""
 
-        Dim ds As New DataSet
+        Dim ds As DataSet
 
         ds = proxy.GetDanocni(SqlStatement, MainWindow.originator)
 

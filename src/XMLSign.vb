@@ -28,7 +28,7 @@ Public Class XMLSign
                 Case "LocalMachineStore"
                     st = New X509Store("MY", StoreLocation.LocalMachine)
                 Case Else
-                    Throw New Exception(("Непознат certificate store."))
+                    Throw New Exception("Непознат certificate store.")
             End Select
             ' OpenExistingOnly means a missing store raises an error instead of being created.
             st.Open(OpenFlags.ReadOnly Or OpenFlags.OpenExistingOnly)
@@ -84,7 +84,6 @@ Public Class XMLSign
 
             ' Create a reference to be signed
             Dim reference As New Reference()
-            Dim reference2 As New Reference()
             ' The document must contain an element with Id "Data", or ComputeSignature fails.
             reference.Uri = "#Data"
 
@@ -130,7 +129,7 @@ Public Class XMLSign
             Return document
         Catch ex As Exception
             ' Shows the error here and still rethrows it, so the caller must handle it as well.
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
             Throw ex
 
         End Try

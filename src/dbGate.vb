@@ -176,8 +176,7 @@ Public Class dbGate
         For Each objParam As System.Data.SqlClient.SqlParameter In objCommand.Parameters
             If (objParam.Direction = System.Data.ParameterDirection.Input) _
                 Or (objParam.Direction = System.Data.ParameterDirection.InputOutput) Then
-                Dim _v As Object = objValues(intCount)
-                objParam.Value = _v
+                objParam.Value = objValues(intCount)
                 intCount = intCount + 1
             End If
         Next
@@ -193,8 +192,7 @@ Public Class dbGate
         For Each objParam As System.Data.SqlClient.SqlParameter In objCommand.Parameters
             If (objParam.Direction = System.Data.ParameterDirection.Input) _
                 Or (objParam.Direction = System.Data.ParameterDirection.InputOutput) Then
-                Dim _v As Object = objValues(intCount)
-                objParam.Value = _v
+                objParam.Value = objValues(intCount)
                 intCount = intCount + 1
             End If
         Next
@@ -295,7 +293,7 @@ Public Class dbGate
         Catch ex As System.Exception
             ' The close is needed here because CloseConnection takes effect only through a
             ' returned reader.
-            If True Then objCommand.Connection.Close()
+            objCommand.Connection.Close()
             Throw ex
         Finally
             ' Disposing the command does not end the reader. The reader and its connection
@@ -343,10 +341,10 @@ Public Class dbGate
             ' The dataset holds the rows, so the shared connection is closed on success too.
             Return objDataSet
         Catch ex As System.Exception
-            If True Then objCommand.Connection.Close()
+            objCommand.Connection.Close()
             Throw ex
         Finally
-            If True Then objCommand.Connection.Close()
+            objCommand.Connection.Close()
             If Not objDataAdapter Is Nothing Then
                 objDataAdapter.Dispose()
             End If
@@ -399,7 +397,7 @@ Public Class dbGate
             Throw ex
         Finally
 
-            If True Then objCommand.Connection.Close()
+            objCommand.Connection.Close()
 
         End Try
     End Sub
@@ -450,7 +448,7 @@ Public Class dbGate
             Throw ex
         Finally
 
-            If True Then Command.Connection.Close()
+            Command.Connection.Close()
         End Try
     End Sub
 
@@ -484,7 +482,7 @@ Public Class dbGate
             Throw ex
         Finally
 
-            If True Then objCommand.Connection.Close()
+            objCommand.Connection.Close()
 
         End Try
     End Function
@@ -512,7 +510,7 @@ Public Class dbGate
             Throw ex
         Finally
 
-            If True Then objCommand.Connection.Close()
+            objCommand.Connection.Close()
         End Try
     End Function
     Public Sub UpdateAll(ByVal ds As System.Data.DataSet, ByVal strItem As String, ByVal disconected As Boolean, ByVal cliCont As String, ByVal cliFile As String, ByVal srvCont As String, ByVal srvFile As String)
@@ -556,7 +554,7 @@ Public Class dbGate
             AddParametersDefUpdate(cmdUpdItem)
 
         Catch ex As System.Exception
-            If True Then cmdUpdItem.Connection.Close()
+            cmdUpdItem.Connection.Close()
             Throw ex
         End Try
 
@@ -579,7 +577,6 @@ Public Class dbGate
             daItem.DeleteCommand = cmdDelItem
             daItem.InsertCommand = cmdInsItem
             daItem.UpdateCommand = cmdUpdItem
-            Dim _tableName = strItem
             ' The mapping array has one slot more than the column count: slot 0 is for
             ' RETURN_VALUE, then one slot per column of Tables(0). Dim Column(n) gives n + 1
             ' elements, so 3 columns give indexes 0 to 3.
@@ -594,7 +591,7 @@ Public Class dbGate
             ' "Table" is the name the adapter gives the first result set, and Update(DataSet)
             ' uses the same mapping. Both Fill and Update therefore work on the dataset table
             ' named strItem.
-            Dim Table() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", _tableName, Column)}
+            Dim Table() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", strItem, Column)}
 
             daItem.TableMappings.AddRange(Table)
 
@@ -602,7 +599,7 @@ Public Class dbGate
                 ' Fill reads procSel within the same transaction into the strItem table before
                 ' the changes are gathered.
                 daItem.Fill(ds, "Table")
-                Dim changedrows As New DataSet
+                Dim changedrows As DataSet
                 changedrows = ds.GetChanges
 
                 If Not (changedrows Is Nothing) Then
@@ -639,14 +636,14 @@ Public Class dbGate
             myTrans.Commit()
         Catch ex As System.Exception
             If Not myTrans Is Nothing Then myTrans.Rollback()
-            If True Then cmdUpdItem.Connection.Close()
+            cmdUpdItem.Connection.Close()
             If Not daItem Is Nothing Then daItem.Dispose()
             cmdInsItem.Dispose()
             cmdDelItem.Dispose()
             cmdUpdItem.Dispose()
             Throw ex
         Finally
-            If True Then cmdUpdItem.Connection.Close()
+            cmdUpdItem.Connection.Close()
             If Not daItem Is Nothing Then daItem.Dispose()
             cmdInsItem.Dispose()
             cmdDelItem.Dispose()
@@ -789,7 +786,7 @@ Public Class dbGate
             AddParametersDefUpdate(cmdUpdItem3)
 
         Catch ex As System.Exception
-            If True Then cmdUpdItem.Connection.Close()
+            cmdUpdItem.Connection.Close()
             Throw ex
         End Try
 
@@ -848,10 +845,6 @@ Public Class dbGate
             daItem3.UpdateCommand = cmdUpdItem3
 
 
-            Dim _tableName As String = strItem
-            Dim _tableName1 As String = strItem1
-            Dim _tableName2 As String = strItem2
-            Dim _tableName3 As String = strItem3
 
             Dim maxRowIndex As Integer = ds.Tables(0).Columns.Count
             Dim maxRowIndex1 As Integer = ds1.Tables(0).Columns.Count
@@ -888,10 +881,10 @@ Public Class dbGate
             Next
 
 
-            Dim Table() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", _tableName, Column)}
-            Dim Table1() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", _tableName1, Column1)}
-            Dim Table2() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", _tableName2, Column2)}
-            Dim Table3() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", _tableName3, Column3)}
+            Dim Table() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", strItem, Column)}
+            Dim Table1() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", strItem1, Column1)}
+            Dim Table2() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", strItem2, Column2)}
+            Dim Table3() As Data.Common.DataTableMapping = {New Data.Common.DataTableMapping("Table", strItem3, Column3)}
 
             daItem.TableMappings.AddRange(Table)
             daItem1.TableMappings.AddRange(Table1)
@@ -905,7 +898,7 @@ Public Class dbGate
                 daItem2.Fill(ds2, "Table")
                 daItem3.Fill(ds3, "Table")
 
-                Dim changedrows As New DataSet
+                Dim changedrows As DataSet
                 changedrows = ds.GetChanges
                 ' Datasets are written one after another in argument order: all changes of ds
                 ' go out before any change of ds1. Where these tables reference each other,
@@ -923,7 +916,7 @@ Public Class dbGate
                     ds.AcceptChanges()
                 End If
 
-                Dim changedrows1 As New DataSet
+                Dim changedrows1 As DataSet
                 changedrows1 = ds1.GetChanges
                 If Not (changedrows1 Is Nothing) Then
                     If Not (changedrows1.GetChanges(DataRowState.Deleted) Is Nothing) Then
@@ -938,7 +931,7 @@ Public Class dbGate
                     ds1.AcceptChanges()
                 End If
 
-                Dim changedrows2 As New DataSet
+                Dim changedrows2 As DataSet
                 changedrows2 = ds2.GetChanges
                 If Not (changedrows2 Is Nothing) Then
                     If Not (changedrows2.GetChanges(DataRowState.Deleted) Is Nothing) Then
@@ -954,7 +947,7 @@ Public Class dbGate
                 End If
 
 
-                Dim changedrows3 As New DataSet
+                Dim changedrows3 As DataSet
                 changedrows3 = ds3.GetChanges
                 If Not (changedrows3 Is Nothing) Then
                     If Not (changedrows3.GetChanges(DataRowState.Deleted) Is Nothing) Then
@@ -988,7 +981,7 @@ Public Class dbGate
             If Not myTrans Is Nothing Then myTrans.Rollback()
             Throw ex
         Finally
-            If True Then cmdUpdItem.Connection.Close()
+            cmdUpdItem.Connection.Close()
             If Not daItem Is Nothing Then daItem.Dispose()
             cmdInsItem.Dispose()
             cmdDelItem.Dispose()
@@ -1021,8 +1014,7 @@ Public Class dbGate
     ''' </summary>
     Public Function GetUSDateTime(ByVal _datum As String)
         If Trim(_datum) <> "" Then
-            Dim _somevalue As System.DateTime = Date.ParseExact(_datum, "MM.dd.yyyy", Nothing)
-            Return _somevalue
+            Return Date.ParseExact(_datum, "MM.dd.yyyy", Nothing)
         Else
             Return Nothing
         End If
@@ -1036,8 +1028,7 @@ Public Class dbGate
     Public Function GetMKDDateTime(ByVal _datum As String)
         Dim culture = New System.Globalization.CultureInfo("mk-MK", True)
         If Trim(_datum) <> "" Then
-            Dim _somevalue As System.DateTime = Date.Parse(_datum, culture, System.Globalization.DateTimeStyles.NoCurrentDateDefault)
-            Return _somevalue
+            Return Date.Parse(_datum, culture, System.Globalization.DateTimeStyles.NoCurrentDateDefault)
 
         Else
             Return Nothing

@@ -117,8 +117,7 @@ Partial Public Class DataTransferWindow
             End Using
             Return True
         Catch ex As Exception
-            ex.Message.ToString()
-            lblStatus.Content = "грешка при проверка на структурата на датотеката:" & ex.Message.ToString
+            lblStatus.Content = "грешка при проверка на структурата на датотеката:" & ex.Message
             lblStatus.Foreground = System.Windows.Media.Brushes.Red
             Return False
         End Try

@@ -32,8 +32,8 @@ Public Class DeadlineReplyWindow : Inherits System.Windows.Window
 
     Private Sub FillGrid()
 
-        Dim ds As New DataSet
-        Dim ds2 As New DataSet
+        Dim ds As DataSet
+        Dim ds2 As DataSet
         If flag = 0 Then
         End If
         ' Code 1 fills the pending grid and code 2 the answered grid. A grid keeps its old table
@@ -69,7 +69,7 @@ Public Class DeadlineReplyWindow : Inherits System.Windows.Window
         End Try
     End Sub
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnOK.Click
-        Dim result, LastStr, mailbody, mailsave, Ending, dozvola As String
+        Dim result, LastStr, mailsave, Ending, dozvola As String
         ' Nothing happens, and no message is shown, while the date box has validation errors.
         If Controls.Validation.GetErrors(txtDatumDozvolaDo).Count = 0 Then
 

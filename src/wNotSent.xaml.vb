@@ -33,7 +33,7 @@ Public Class NotSentWindow
         ' the service unchanged.
         If Validation.GetErrors(txtDatum).Count = 0 Then
             lblContent.Content = ""
-            Dim lista As New DataSet
+            Dim lista As DataSet
             lista = proxy.ListNepreneseniPodatoci(txtDatum.Text, txtRpt.Text, MainWindow.originator)
             ' Only the first table of the returned set is bound to the grid.
             ResultsGrid.DataContext = lista.Tables(0)
@@ -44,7 +44,7 @@ Public Class NotSentWindow
     Private Sub btnReport_Click(sender As Object, e As RoutedEventArgs) Handles btnReport.Click
         If Validation.GetErrors(txtDatum).Count = 0 Then
             lblContent.Content = ""
-            Dim lista As New DataSet
+            Dim lista As DataSet
             ' Same validation and binding as the data list; only the service call differs.
             lista = proxy.ListNepreneseniIzvestai(txtDatum.Text, txtRpt.Text, MainWindow.originator)
             ResultsGrid.DataContext = lista.Tables(0)

@@ -177,7 +177,7 @@ Public Class ReportTransferWindow
 
             Select Case ParamMenu
                 Case 0 'ofi1
-                    y = proxy.ProveriRok(InstitutionCode, "OFI1", Convert.ToDateTime(datum, New MKDCultureInfo), MainWindow.originator)
+                    y = proxy.ProveriRok(InstitutionCode, "OFI1", datum, MainWindow.originator)
             End Select
 
             ' Any two-character reply is taken as the deadline and institution passing; any other

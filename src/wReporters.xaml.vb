@@ -19,7 +19,7 @@ Partial Public Class ReportersWindow
         cbSektor.DataContext = MainWindow.proxy.ListSectors(MainWindow.originator)
         cbSektor.DisplayMemberPath = "opis"
 
-        Dim dat As New DataSet
+        Dim dat As DataSet
         dat = MainWindow.proxy.SelInst(MainWindow.originator)
         ' If the service returns no table, the grid stays unbound.
         If dat.Tables.Count > 0 Then
@@ -112,8 +112,7 @@ Partial Public Class ReportersWindow
     End Sub
 
     Public Function Findsektor(ByVal kod As String) As String
-        Dim s As String = ""
-        Return MainWindow.proxy.FindSektor(s, kod, MainWindow.originator)
+        Return MainWindow.proxy.FindSektor("", kod, MainWindow.originator)
     End Function
 
     Private Sub tbPConfirm_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles tbPConfirm.Click

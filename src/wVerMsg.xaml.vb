@@ -26,7 +26,6 @@ Public Class VersionMessageWindow
     Private Sub Window_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded
         ' The OFIweb key must exist, otherwise ToString on Nothing throws while loading.
         pLoc = ConfigurationManager.AppSettings.Item("OFIweb").ToString
-        Dim wName As String = My.Application.Info.ProductName
         MessageLabel.Content = "Верзијата на " & "NorbeVio" & " (" & verClient & ") е РАЗЛИЧНА од последната верзија на " & "OFI системот" & " (" & verSystem & ")."
         ' Replaces the link set in XAML with the configured address; a relative or malformed value
         ' throws here.
