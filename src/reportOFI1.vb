@@ -93,55 +93,54 @@ Public Class reportOFI1
         excO.Application.ActiveSheet.Range("A4:A5").Font.Bold = True
         excO.Application.ActiveSheet.Range("A4:A5").Font.Italic = True
         excO.Application.ActiveSheet.cells(4, 1).value = "е_код"
-        ' The weight argument 2 is a thin border.
-        excO.Application.ActiveSheet.Range("A4:A5").BorderAround(, 2)
+        excO.Application.ActiveSheet.Range("A4:A5").BorderAround(, Excel.XlBorderWeight.xlThin)
 
         excO.Application.ActiveSheet.Range("B4:B5").MergeCells = True
         excO.Application.ActiveSheet.Range("B4:B5").Font.Bold = True
         excO.Application.ActiveSheet.Range("B4:B5").Font.Italic = True
         excO.Application.ActiveSheet.cells(4, 2).value = "Во илјади денари"
-        excO.Application.ActiveSheet.Range("B4:B5").BorderAround(, 2)
+        excO.Application.ActiveSheet.Range("B4:B5").BorderAround(, Excel.XlBorderWeight.xlThin)
 
         excO.Application.ActiveSheet.Range("C4:C5").MergeCells = True
         excO.Application.ActiveSheet.Range("C4:C5").Font.Bold = True
         excO.Application.ActiveSheet.cells(4, 3).value = "Состојба на почеток на периодот"
-        excO.Application.ActiveSheet.Range("C4:C5").BorderAround(, 2)
+        excO.Application.ActiveSheet.Range("C4:C5").BorderAround(, Excel.XlBorderWeight.xlThin)
 
         ' Transactions and revaluation each span two columns, with their subheadings in row 5; the
         ' other headings merge rows 4 and 5.
         excO.Application.ActiveSheet.Range("D4:E4").MergeCells = True
         excO.Application.ActiveSheet.Range("D4:E4").Font.Bold = True
         excO.Application.ActiveSheet.cells(4, 4).value = "Трансакции"
-        excO.Application.ActiveSheet.Range("D4:E4").BorderAround(, 2)
+        excO.Application.ActiveSheet.Range("D4:E4").BorderAround(, Excel.XlBorderWeight.xlThin)
 
         excO.Application.ActiveSheet.Range("F4:G4").MergeCells = True
         excO.Application.ActiveSheet.Range("F4:G4").Font.Bold = True
         excO.Application.ActiveSheet.cells(4, 6).value = "Ревалоризација"
-        excO.Application.ActiveSheet.Range("F4:G4").BorderAround(, 2)
+        excO.Application.ActiveSheet.Range("F4:G4").BorderAround(, Excel.XlBorderWeight.xlThin)
 
         excO.Application.ActiveSheet.Range("H4:H5").MergeCells = True
         excO.Application.ActiveSheet.Range("H4:H5").Font.Bold = True
         excO.Application.ActiveSheet.cells(4, 8).value = "Останати промени"
-        excO.Application.ActiveSheet.Range("H4:H5").BorderAround(, 2)
+        excO.Application.ActiveSheet.Range("H4:H5").BorderAround(, Excel.XlBorderWeight.xlThin)
 
 
         excO.Application.ActiveSheet.Range("I4:I5").MergeCells = True
         excO.Application.ActiveSheet.Range("I4:I5").Font.Bold = True
         excO.Application.ActiveSheet.cells(4, 9).value = "Состојба на крај на период (крајна состојба)"
-        excO.Application.ActiveSheet.Range("I4:I5").BorderAround(, 2)
+        excO.Application.ActiveSheet.Range("I4:I5").BorderAround(, Excel.XlBorderWeight.xlThin)
 
         excO.Application.ActiveSheet.cells(5, 4).value = "Стекнување со средства/обврски"
-        excO.Application.ActiveSheet.cells(5, 4).BorderAround(, 2)
+        excO.Application.ActiveSheet.cells(5, 4).BorderAround(, Excel.XlBorderWeight.xlThin)
         excO.Application.ActiveSheet.cells(5, 4).font.Size = 9
         excO.Application.ActiveSheet.cells(5, 5).value = "Намалување на средства/обврски"
-        excO.Application.ActiveSheet.cells(5, 5).BorderAround(, 2)
+        excO.Application.ActiveSheet.cells(5, 5).BorderAround(, Excel.XlBorderWeight.xlThin)
         excO.Application.ActiveSheet.cells(5, 5).font.Size = 9
 
         excO.Application.ActiveSheet.cells(5, 6).value = "Промени по основ на курсни разлики"
-        excO.Application.ActiveSheet.cells(5, 6).BorderAround(, 2)
+        excO.Application.ActiveSheet.cells(5, 6).BorderAround(, Excel.XlBorderWeight.xlThin)
         excO.Application.ActiveSheet.cells(5, 6).font.Size = 9
         excO.Application.ActiveSheet.cells(5, 7).value = "Промени по основ на разлики во цени"
-        excO.Application.ActiveSheet.cells(5, 7).BorderAround(, 2)
+        excO.Application.ActiveSheet.cells(5, 7).BorderAround(, Excel.XlBorderWeight.xlThin)
         excO.Application.ActiveSheet.cells(5, 7).font.Size = 9
 
         excO.Application.ActiveSheet.Range("A4:I5").HorizontalAlignment = 3
@@ -168,32 +167,32 @@ Public Class reportOFI1
 
             ' A DBNull field becomes empty text, so missing values leave a blank cell.
             excO.Application.ActiveSheet.cells(i, 1).value = dt.Rows(j).Item(0).ToString()
-            excO.Application.ActiveSheet.cells(i, 1).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 1).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             excO.Application.ActiveSheet.cells(i, 2).value = dt.Rows(j).Item(1).ToString()
-            excO.Application.ActiveSheet.cells(i, 2).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 2).BorderAround(, Excel.XlBorderWeight.xlThin)
             excO.Application.ActiveSheet.cells(i, 2).WrapText = True
 
             excO.Application.ActiveSheet.cells(i, 3).value = dt.Rows(j).Item(2).ToString()
-            excO.Application.ActiveSheet.cells(i, 3).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 3).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             excO.Application.ActiveSheet.cells(i, 4).value = dt.Rows(j).Item(3).ToString()
-            excO.Application.ActiveSheet.cells(i, 4).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 4).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             excO.Application.ActiveSheet.cells(i, 5).value = dt.Rows(j).Item(4).ToString()
-            excO.Application.ActiveSheet.cells(i, 5).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 5).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             excO.Application.ActiveSheet.cells(i, 6).value = dt.Rows(j).Item(5).ToString()
-            excO.Application.ActiveSheet.cells(i, 6).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 6).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             excO.Application.ActiveSheet.cells(i, 7).value = dt.Rows(j).Item(6).ToString()
-            excO.Application.ActiveSheet.cells(i, 7).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 7).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             excO.Application.ActiveSheet.cells(i, 8).value = dt.Rows(j).Item(7).ToString()
-            excO.Application.ActiveSheet.cells(i, 8).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 8).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             excO.Application.ActiveSheet.cells(i, 9).value = dt.Rows(j).Item(8).ToString()
-            excO.Application.ActiveSheet.cells(i, 9).BorderAround(, 2)
+            excO.Application.ActiveSheet.cells(i, 9).BorderAround(, Excel.XlBorderWeight.xlThin)
 
             ' Column 10 is a row-type flag: "1" gets the first fill, any other value gets the
             ' second fill and bold code and name.

@@ -313,3 +313,7 @@ End Class
 Public Enum XlPageOrientation
     xlLandscape = 2
 End Enum
+
+Public Enum XlBorderWeight
+    xlThin = 2
+End Enum
