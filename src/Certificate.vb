@@ -26,41 +26,41 @@ Public Class Certificate
     ''' below leave their fields at Nothing.
     ''' </summary>
     Public Sub New(ByVal originator As String)
-        Dim S1 As String
+        Dim part As String
         ' Splits only at a comma that a key and "=" follow, so a value that itself contains a
         ' comma stays whole.
-        Dim s2() As String = Text.RegularExpressions.Regex.Split(originator, ",(?=\s*[\w.]+=)")
-        Dim ss2 As String
+        Dim parts() As String = Text.RegularExpressions.Regex.Split(originator, ",(?=\s*[\w.]+=)")
+        Dim key As String
 
         _originator = originator
 
-        For Each S1 In s2
-            If S1.Trim <> "" Then
+        For Each part In parts
+            If part.Trim <> "" Then
                 ' Leading spaces after each comma are dropped from the key; the value keeps its
                 ' spacing. Every non-blank part must contain "=", because without one Left gets a
                 ' length of -1 and throws.
-                ss2 = LTrim(Left(S1, InStr(S1, "=", CompareMethod.Text) - 1))
-                If ss2 = "SERIALNUMBER" Then
+                key = LTrim(Left(part, InStr(part, "=", CompareMethod.Text) - 1))
+                If key = "SERIALNUMBER" Then
                     ' The value is everything after the first "=", so later "=" signs stay in it.
                     ' For example, " SERIALNUMBER=123=A" gives "123=A".
-                    _MB = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "E" Then
-                    _email = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "OU" Then
-                    _ou = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "O" Then
-                    _o = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "G" Then
-                    _ime = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "SN" Then
-                    _prezime = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "CN" Then
+                    _MB = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "E" Then
+                    _email = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "OU" Then
+                    _ou = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "O" Then
+                    _o = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "G" Then
+                    _ime = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "SN" Then
+                    _prezime = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "CN" Then
                     ' Only the first CN is kept; later CN parts are ignored.
                     If IsNothing(_imeprezime) Then
-                        _imeprezime = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
+                        _imeprezime = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
                     End If
-                ElseIf ss2 = "C" Then
-                    _c = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
+                ElseIf key = "C" Then
+                    _c = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
                 Else
                     _Error = True
                 End If
@@ -76,34 +76,34 @@ Public Class Certificate
     ''' Same parsing as the single-argument constructor, plus the issuer is stored.
     ''' </summary>
     Public Sub New(ByVal issuer As String, ByVal originator As String)
-        Dim S1 As String
-        Dim s2() As String = Text.RegularExpressions.Regex.Split(originator, ",(?=\s*[\w.]+=)")
-        Dim ss2 As String
+        Dim part As String
+        Dim parts() As String = Text.RegularExpressions.Regex.Split(originator, ",(?=\s*[\w.]+=)")
+        Dim key As String
 
         _originator = originator
         _issuer = issuer
 
-        For Each S1 In s2
-            If S1.Trim <> "" Then
-                ss2 = LTrim(Left(S1, InStr(S1, "=", CompareMethod.Text) - 1))
-                If ss2 = "SERIALNUMBER" Then
-                    _MB = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "E" Then
-                    _email = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "OU" Then
-                    _ou = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "O" Then
-                    _o = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "G" Then
-                    _ime = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "SN" Then
-                    _prezime = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
-                ElseIf ss2 = "CN" Then
+        For Each part In parts
+            If part.Trim <> "" Then
+                key = LTrim(Left(part, InStr(part, "=", CompareMethod.Text) - 1))
+                If key = "SERIALNUMBER" Then
+                    _MB = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "E" Then
+                    _email = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "OU" Then
+                    _ou = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "O" Then
+                    _o = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "G" Then
+                    _ime = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "SN" Then
+                    _prezime = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
+                ElseIf key = "CN" Then
                     If IsNothing(_imeprezime) Then
-                        _imeprezime = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
+                        _imeprezime = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
                     End If
-                ElseIf ss2 = "C" Then
-                    _c = Mid(S1, InStr(S1, "=", CompareMethod.Text) + 1)
+                ElseIf key = "C" Then
+                    _c = Mid(part, InStr(part, "=", CompareMethod.Text) + 1)
                 Else
                     _Error = True
                 End If

@@ -3,8 +3,8 @@
 ''' </summary>
 Friend NotInheritable Class ContentPropertyAttribute
     Inherits Attribute
-    Private _p1 As String
-    Public Sub New(p1 As String)
-        _p1 = p1
+    Private _name As String
+    Public Sub New(name As String)
+        _name = name
     End Sub
 End Class

@@ -3,8 +3,8 @@
 ''' </summary>
 Friend NotInheritable Class DefaultPropertyAttribute
     Inherits Attribute
-    Private _p1 As String
-    Sub New(ByVal p1 As String)
-        _p1 = p1
+    Private _name As String
+    Sub New(ByVal name As String)
+        _name = name
     End Sub
 End Class

@@ -71,10 +71,10 @@ Partial Public Class MainWindow
                 Dim currentUser As WindowsIdentity = WindowsIdentity.GetCurrent
                 originator = currentUser.Name
             Else
-                Dim dlgWIP As New LoginWindow(Me)
+                Dim dlgLogin As New LoginWindow(Me)
                 ' On cancel, a message is shown unless flag is 2, then End stops the process at
                 ' once.
-                If dlgWIP.ShowDialog <> True Then
+                If dlgLogin.ShowDialog <> True Then
                     If flag <> 2 Then
                         MsgBox(LoginWindow.ControlResponse.Substring(1), MsgBoxStyle.OkOnly)
                     End If
@@ -141,44 +141,44 @@ Partial Public Class MainWindow
     End Sub
     Private Sub MenuItemOnClick(ByVal sender As Object, ByVal e As RoutedEventArgs)
         ' The tooltip is read late-bound, in the format "x.ClassName.N"; for example,
-        ' "m.SomeWindow.2" gives str "SomeWindow" and o 2.
+        ' "m.SomeWindow.2" gives className "SomeWindow" and paramMenu 2.
         Dim MenuName As String = e.OriginalSource.ToolTip.Value.ToString
-        Dim str As String
-        Dim o As Integer = 0 ' ако е 0 се отвораат прозорци само за глобална употреба (без да е парцијализиран userControl)
+        Dim className As String
+        Dim paramMenu As Integer = 0 ' ако е 0 се отвораат прозорци само за глобална употреба (без да е парцијализиран userControl)
         If InStr(MenuName, ".") > 0 Then
-            str = Mid(MenuName, InStr(MenuName, ".") + 1)
-            If InStr(str, ".") > 0 Then
-                o = Mid(str, InStr(str, ".") + 1)
-                str = Mid(str, 1, InStr(str, ".") - 1)
+            className = Mid(MenuName, InStr(MenuName, ".") + 1)
+            If InStr(className, ".") > 0 Then
+                paramMenu = Mid(className, InStr(className, ".") + 1)
+                className = Mid(className, 1, InStr(className, ".") - 1)
             End If
         Else
-            str = MenuName
+            className = MenuName
         End If
         ' Window classes are expected in a namespace named like the assembly.
-        Dim className As String = Reflection.Assembly.GetExecutingAssembly().GetName().Name
+        Dim assemblyName As String = Reflection.Assembly.GetExecutingAssembly().GetName().Name
 
         Try
-            If str = "wAppVersion" Then
+            If className = "wAppVersion" Then
                 Dim wVer = New VersionCheckWindow(Me, VerClient, VerSystem)
                 wVer.Show()
-            ElseIf str = "wVerMsg" Then
+            ElseIf className = "wVerMsg" Then
                 Dim wVer = New VersionMessageWindow(Me, VerClient, VerSystem)
                 wVer.ShowDialog()
             Else
                 ' convert string to Type
-                Dim objType As Type = Type.[GetType](className & "." & str)
+                Dim objType As Type = Type.[GetType](assemblyName & "." & className)
 
                 ' create an instance
                 Dim obj As Object = Activator.CreateInstance(objType)
-                If o <> 0 Then
+                If paramMenu <> 0 Then
                     ' Late-bound, so the window must expose paramMenu.
-                    obj.paramMenu = o
+                    obj.paramMenu = paramMenu
                 End If
                 ' The type needs a parameterless constructor and must be a Window.
                 CType(obj, Window).WindowStartupLocation = WindowStartupLocation.CenterOwner
 
                 Dim win As Window = CType(obj, Window)
-                win.Name = str
+                win.Name = className
                 win.Owner = Me
                 win.Show()
             End If

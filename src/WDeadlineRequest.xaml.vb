@@ -109,8 +109,8 @@ Public Class DeadlineRequestWindow
         If (e.Column.Header = "датум") Then
             Dim dataColumn As DataGridTextColumn = TryCast(e.Column, DataGridTextColumn)
             If (Not (dataColumn Is Nothing)) Then
-                Dim name As String = DateTimeFormatInfo.CurrentInfo.ShortDatePattern
-                dataColumn.Binding.StringFormat = "{0:" + name + "}"
+                Dim dateFormat As String = DateTimeFormatInfo.CurrentInfo.ShortDatePattern
+                dataColumn.Binding.StringFormat = "{0:" + dateFormat + "}"
             End If
         End If
     End Sub
@@ -119,8 +119,8 @@ Public Class DeadlineRequestWindow
         If (e.Column.Header = "датум") Then
             Dim dataColumn As DataGridTextColumn = TryCast(e.Column, DataGridTextColumn)
             If (Not (dataColumn Is Nothing)) Then
-                Dim name As String = DateTimeFormatInfo.CurrentInfo.ShortDatePattern
-                dataColumn.Binding.StringFormat = "{0:" + name + "}"
+                Dim dateFormat As String = DateTimeFormatInfo.CurrentInfo.ShortDatePattern
+                dataColumn.Binding.StringFormat = "{0:" + dateFormat + "}"
             End If
         End If
     End Sub

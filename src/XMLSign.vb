@@ -47,10 +47,10 @@ Public Class XMLSign
                     For index = 0 To findRes.Count - 1
 
                         ' The extension is looked up by its OID, which no system language changes.
-                        Dim useKey As X509KeyUsageExtension = DirectCast(findRes(index).Extensions("2.5.29.15"), X509KeyUsageExtension)
+                        Dim keyUsage As X509KeyUsageExtension = DirectCast(findRes(index).Extensions("2.5.29.15"), X509KeyUsageExtension)
                         ' A key usage that includes DigitalSignature matches, whatever other flags
                         ' it carries; a certificate without the extension is skipped.
-                        If useKey IsNot Nothing AndAlso (useKey.KeyUsages And X509KeyUsageFlags.DigitalSignature) = X509KeyUsageFlags.DigitalSignature Then
+                        If keyUsage IsNot Nothing AndAlso (keyUsage.KeyUsages And X509KeyUsageFlags.DigitalSignature) = X509KeyUsageFlags.DigitalSignature Then
                             cert = findRes(index)
                             Exit For
                         End If
@@ -102,8 +102,8 @@ Public Class XMLSign
             Dim keyInfo As New KeyInfo()
             ' Embeds the signer certificate so a verifier can check the signature without a
             ' separate key.
-            Dim myCert As KeyInfoX509Data = New KeyInfoX509Data(cert)
-            keyInfo.AddClause(myCert)
+            Dim x509Data As KeyInfoX509Data = New KeyInfoX509Data(cert)
+            keyInfo.AddClause(x509Data)
             signedXml.KeyInfo = keyInfo
             ''#########################################################
 

@@ -580,10 +580,10 @@ Public Class dbGate
             ' The mapping array has one slot more than the column count: slot 0 is for
             ' RETURN_VALUE, then one slot per column of Tables(0). Dim Column(n) gives n + 1
             ' elements, so 3 columns give indexes 0 to 3.
-            Dim maxRowIndex As Integer = ds.Tables(0).Columns.Count
-            Dim Column(maxRowIndex) As Data.Common.DataColumnMapping
+            Dim columnCount As Integer = ds.Tables(0).Columns.Count
+            Dim Column(columnCount) As Data.Common.DataColumnMapping
             Column(0) = New Data.Common.DataColumnMapping("RETURN_VALUE", "RETURN_VALUE")
-            For ind1 = 1 To maxRowIndex
+            For ind1 = 1 To columnCount
                 Dim _columnName As String = ds.Tables(0).Columns(ind1 - 1).ColumnName
                 Column(ind1) = New Data.Common.DataColumnMapping(_columnName, _columnName)
             Next
@@ -846,36 +846,36 @@ Public Class dbGate
 
 
 
-            Dim maxRowIndex As Integer = ds.Tables(0).Columns.Count
-            Dim maxRowIndex1 As Integer = ds1.Tables(0).Columns.Count
-            Dim maxRowIndex2 As Integer = ds2.Tables(0).Columns.Count
-            Dim maxRowIndex3 As Integer = ds3.Tables(0).Columns.Count
+            Dim columnCount As Integer = ds.Tables(0).Columns.Count
+            Dim columnCount1 As Integer = ds1.Tables(0).Columns.Count
+            Dim columnCount2 As Integer = ds2.Tables(0).Columns.Count
+            Dim columnCount3 As Integer = ds3.Tables(0).Columns.Count
 
-            Dim Column(maxRowIndex) As Data.Common.DataColumnMapping
+            Dim Column(columnCount) As Data.Common.DataColumnMapping
             Column(0) = New Data.Common.DataColumnMapping("RETURN_VALUE", "RETURN_VALUE")
 
-            Dim Column1(maxRowIndex1) As Data.Common.DataColumnMapping
+            Dim Column1(columnCount1) As Data.Common.DataColumnMapping
             Column1(0) = New Data.Common.DataColumnMapping("RETURN_VALUE", "RETURN_VALUE")
 
-            Dim Column2(maxRowIndex2) As Data.Common.DataColumnMapping
+            Dim Column2(columnCount2) As Data.Common.DataColumnMapping
             Column2(0) = New Data.Common.DataColumnMapping("RETURN_VALUE", "RETURN_VALUE")
 
-            Dim Column3(maxRowIndex3) As Data.Common.DataColumnMapping
+            Dim Column3(columnCount3) As Data.Common.DataColumnMapping
             Column3(0) = New Data.Common.DataColumnMapping("RETURN_VALUE", "RETURN_VALUE")
 
-            For ind1 = 1 To maxRowIndex
+            For ind1 = 1 To columnCount
                 Dim _columnName As String = ds.Tables(0).Columns(ind1 - 1).ColumnName
                 Column(ind1) = New Data.Common.DataColumnMapping(_columnName, _columnName)
             Next
-            For ind1 = 1 To maxRowIndex1
+            For ind1 = 1 To columnCount1
                 Dim _columnName As String = ds1.Tables(0).Columns(ind1 - 1).ColumnName
                 Column1(ind1) = New Data.Common.DataColumnMapping(_columnName, _columnName)
             Next
-            For ind1 = 1 To maxRowIndex2
+            For ind1 = 1 To columnCount2
                 Dim _columnName As String = ds2.Tables(0).Columns(ind1 - 1).ColumnName
                 Column2(ind1) = New Data.Common.DataColumnMapping(_columnName, _columnName)
             Next
-            For ind1 = 1 To maxRowIndex3
+            For ind1 = 1 To columnCount3
                 Dim _columnName As String = ds3.Tables(0).Columns(ind1 - 1).ColumnName
                 Column3(ind1) = New Data.Common.DataColumnMapping(_columnName, _columnName)
             Next

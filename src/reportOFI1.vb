@@ -42,8 +42,8 @@ Public Class reportOFI1
     Public Sub createExcelRptAK(ByVal ds As DataSet, ByVal datum As Date, ByVal IKODNBRM As String, ByVal nazivIKODNBRM As String)
         Dim objApp As New Excel.Application()
         Dim objSht1 As Excel.Worksheet = Nothing
-        Dim objBooks As Excel.Workbook
-        Dim objBook As Object = System.Reflection.Missing.Value
+        Dim objBook As Excel.Workbook
+        Dim objTemplate As Object = System.Reflection.Missing.Value
         Dim oldCI As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
         Dim newCI As New MKDCultureInfo
         Dim startRow As Integer
@@ -52,8 +52,8 @@ Public Class reportOFI1
             '' Change to Macedonian
             System.Threading.Thread.CurrentThread.CurrentCulture = newCI
 
-            objBooks = objApp.Workbooks.Add(objBook)
-            objSht1 = CType(objBooks.Worksheets(1), Excel.Worksheet)
+            objBook = objApp.Workbooks.Add(objTemplate)
+            objSht1 = CType(objBook.Worksheets(1), Excel.Worksheet)
 
             startRow = 9
             ' With no table returned, Excel is still shown with an empty workbook.

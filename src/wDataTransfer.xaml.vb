@@ -187,7 +187,7 @@ Partial Public Class DataTransferWindow
 
             Inst = MainWindow.inst
             Dim DATUM As DateTime
-            Dim IKODNBRM, NZ As String
+            Dim IKODNBRM, datumText As String
             Dim XMLprocitaj As New XmlDocument()
             XMLprocitaj.XmlResolver = Nothing
 
@@ -203,13 +203,13 @@ Partial Public Class DataTransferWindow
             End Try
 
             Try
-                NZ = docNode.ChildNodes.Item(0).Attributes("datum").Value
+                datumText = docNode.ChildNodes.Item(0).Attributes("datum").Value
             Catch ex As System.NullReferenceException
                 Err.Raise(-5, "Провери XML", "Не е дефиниран датум во XML датотеката.")
             End Try
             ' CDate parses with the current culture settings; text it cannot parse throws and
             ' lands in the general Catch.
-            DATUM = CDate(NZ)
+            DATUM = CDate(datumText)
             ' Проверка на институција
             If Not Inst.Contains(IKODNBRM) Then Err.Raise(-5, "Провери XML", "Не можете да известувате за институцијата наведена во XML датотеката.")
             Dim proverkaRoK As String = ""

@@ -69,7 +69,7 @@ Public Class DeadlineReplyWindow : Inherits System.Windows.Window
         End Try
     End Sub
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnOK.Click
-        Dim result, LastStr, mailsave, Ending, dozvola As String
+        Dim result, recipient, mailsave, mailSign, dozvola As String
         ' Nothing happens, and no message is shown, while the date box has validation errors.
         If Controls.Validation.GetErrors(txtDatumDozvolaDo).Count = 0 Then
 
@@ -87,21 +87,21 @@ Public Class DeadlineReplyWindow : Inherits System.Windows.Window
             End If
 
 
-            Ending = vbCrLf + vbCrLf + vbCrLf & "Со почит," & vbCrLf & "Дирекција за статистика" & vbCrLf & "Централна финансиска институција"
+            mailSign = vbCrLf + vbCrLf + vbCrLf & "Со почит," & vbCrLf & "Дирекција за статистика" & vbCrLf & "Централна финансиска институција"
 
             Dim separatorPos As Integer = InStr(txtBaratel.Text, "<>")
             If separatorPos > 0 Then
-                LastStr = txtBaratel.Text.Substring(separatorPos + 1)
+                recipient = txtBaratel.Text.Substring(separatorPos + 1)
             Else
-                LastStr = ""
+                recipient = ""
             End If
 
-            If LastStr <> "" Then
-                mailsave = "Почитувани, " & vbCrLf & "Во врска со Вашето барање од  " + txtDatumBaranje.Text + ", поднесено од корисникот " + txtBaratel.Text + ", Ве известуваме дека истото " + dozvola + vbCrLf & "За повеќе информации можете да се обратите кај администраторите на eOFI." + Ending
+            If recipient <> "" Then
+                mailsave = "Почитувани, " & vbCrLf & "Во врска со Вашето барање од  " + txtDatumBaranje.Text + ", поднесено од корисникот " + txtBaratel.Text + ", Ве известуваме дека истото " + dozvola + vbCrLf & "За повеќе информации можете да се обратите кај администраторите на eOFI." + mailSign
                 ' The first character of the permit type must be a digit, or ToInt16 throws.
                 ' SelectedIndex goes through as the decision: 0 is refusal and 1 is approval, in
                 ' ListBox item order.
-                result = proxy.UpdDLrequest(txtIKODNBRM.Text, txtRpt.Text, txtDatum.Text, txtDatumBaranje.Text, System.Convert.ToInt16(Strings.Left(txtVidDozvola.Text, 1)), txtDatumDozvolaDo.Text, lboxStat.SelectedIndex, MainWindow.UserDetail, "OFIadmin@reports.example", LastStr, "eOFI - Одговор на барањето за продолжување на рок од " + txtDatumBaranje.Text, mailsave, tbZabNORVANIA.Text, MainWindow.originator)
+                result = proxy.UpdDLrequest(txtIKODNBRM.Text, txtRpt.Text, txtDatum.Text, txtDatumBaranje.Text, System.Convert.ToInt16(Strings.Left(txtVidDozvola.Text, 1)), txtDatumDozvolaDo.Text, lboxStat.SelectedIndex, MainWindow.UserDetail, "OFIadmin@reports.example", recipient, "eOFI - Одговор на барањето за продолжување на рок од " + txtDatumBaranje.Text, mailsave, tbZabNORVANIA.Text, MainWindow.originator)
                 ' Reloads both grids before the result is checked, so the answered request leaves
                 ' the pending list even when an error message is shown.
                 FillGrid()

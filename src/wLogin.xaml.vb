@@ -75,7 +75,7 @@ Public Class LoginWindow
         Dim s_day As Short = Day(d)
         Dim s_month As Short = Month(d)
         Dim s_year As Short = Year(d)
-        Dim fn As String = ""
+        Dim first As String = ""
 
         ' Day and month are not zero-padded, so the ninth day of the first month gives "9.1."
         ' followed by the year.
@@ -84,7 +84,7 @@ Public Class LoginWindow
         If (DetailsCheckBox.IsChecked) Then
             ' The flag is "first" only when the details box is ticked; otherwise an empty string
             ' is sent.
-            fn = "first"
+            first = "first"
         End If
 
         InstitutionCode = IkodnbrmTextBox.Text
@@ -95,7 +95,7 @@ Public Class LoginWindow
         If SignXMLDoc() = True Then
 
             ' The service checks the signed document, so signing must succeed before this call.
-            ControlResponse = proxy.CertKontrola(XMLContent, InstitutionCode, fn)
+            ControlResponse = proxy.CertKontrola(XMLContent, InstitutionCode, first)
 
             ' The reply's first character marks the outcome ("1" means accepted); the rest is the
             ' status text shown below.
@@ -115,11 +115,11 @@ Public Class LoginWindow
     End Sub
 
 
-    Private Sub cb_Checked(sender As Object, e As RoutedEventArgs) Handles DetailsCheckBox.Checked
+    Private Sub DetailsCheckBox_Checked(sender As Object, e As RoutedEventArgs) Handles DetailsCheckBox.Checked
         DetailsGroup.Visibility = Windows.Visibility.Visible
     End Sub
 
-    Private Sub cb_UnChecked(sender As Object, e As RoutedEventArgs) Handles DetailsCheckBox.Unchecked
+    Private Sub DetailsCheckBox_Unchecked(sender As Object, e As RoutedEventArgs) Handles DetailsCheckBox.Unchecked
         DetailsGroup.Visibility = Windows.Visibility.Hidden
     End Sub
 

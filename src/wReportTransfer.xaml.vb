@@ -27,7 +27,7 @@ Public Class ReportTransferWindow
         btnSignRpt.IsEnabled = False
     End Sub
 
-    Private Sub btnRpt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GenerateButton.Click
+    Private Sub GenerateButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GenerateButton.Click
         Dim dv As New DateValidator
         Dim vr As ValidationResult
         vr = dv.Validate(txtDatum.Text, New MKDCultureInfo)
@@ -143,18 +143,18 @@ Public Class ReportTransferWindow
         End Try
     End Sub
     Sub IspratiReportOFi1(ByVal rpt As String)
-        Dim csr As Cursor
-        csr = Me.Cursor
+        Dim cursorSave As Cursor
+        cursorSave = Me.Cursor
         ' The previous cursor is kept so Finally can restore it whether sending succeeds or
         ' throws.
         Me.Cursor = Cursors.Wait
         Try
-            Dim s1 As String = proxy.SendXMLSignedReport(_reportXml, uname, Password, domain, datum, InstitutionCode, rpt, MainWindow.originator)
-            If s1 = "ok" Then
+            Dim status As String = proxy.SendXMLSignedReport(_reportXml, uname, Password, domain, datum, InstitutionCode, rpt, MainWindow.originator)
+            If status = "ok" Then
                 lblStatus.Content = "Извештајот е пренесен."
                 lblStatus.Foreground = Windows.Media.Brushes.DarkGreen
             Else
-                lblStatus.Content = "Извештајот НЕ е пренесен." & s1
+                lblStatus.Content = "Извештајот НЕ е пренесен." & status
                 lblStatus.Foreground = Windows.Media.Brushes.Red
             End If
         Catch pex As ServiceModel.ProtocolException
@@ -166,25 +166,25 @@ Public Class ReportTransferWindow
             lblStatus.Foreground = Windows.Media.Brushes.Red
             lblStatus.Content = lblStatus.Content & ex.Message
         Finally
-            Me.Cursor = csr
+            Me.Cursor = cursorSave
         End Try
     End Sub
 
 
     Function ProveriRokIBanka(ByVal rpt As String) As Boolean
         Try
-            Dim y As String = ""
+            Dim proverkaRok As String = ""
 
             Select Case ParamMenu
                 Case 0 'ofi1
-                    y = proxy.ProveriRok(InstitutionCode, "OFI1", datum, MainWindow.originator)
+                    proverkaRok = proxy.ProveriRok(InstitutionCode, "OFI1", datum, MainWindow.originator)
             End Select
 
             ' Any two-character reply is taken as the deadline and institution passing; any other
             ' text is shown to the user as the reason.
-            If Len(y) <> 2 Then
+            If Len(proverkaRok) <> 2 Then
                 lblStatus.Foreground = Windows.Media.Brushes.Red
-                lblStatus.Content = y
+                lblStatus.Content = proverkaRok
                 Return False
             Else
                 lblStatus.Foreground = Windows.Media.Brushes.DarkGreen

@@ -50,9 +50,9 @@ Partial Public Class ReportersWindow
                 ' IKODNBRMtemp, column 8 and DatOd/DatDo. This lets the server find the record
                 ' even when ИКОД, reporter or dates were changed in the form. An institution row
                 ' must still be selected.
-                MainWindow.proxy.UpdInst(tbIKODNBRM.Text, tbMAtbBrOFI.Text, tbNaziv.Text, tbAdresa.Text, tbKonLice.Text, tbEMail.Text, tbTel.Text, tbDrustvoUprav.Text, tbIzvestuvac.Text, tbDatumOd.Text, tbDatumDo.Text, IKODNBRMtemp, dg.SelectedItem(8).ToString, DatOd, DatDo, MainWindow.originator)
+                MainWindow.proxy.UpdInst(tbIKODNBRM.Text, tbMatBrOFI.Text, tbNaziv.Text, tbAdresa.Text, tbKonLice.Text, tbEMail.Text, tbTel.Text, tbDrustvoUprav.Text, tbIzvestuvac.Text, tbDatumOd.Text, tbDatumDo.Text, IKODNBRMtemp, dg.SelectedItem(8).ToString, DatOd, DatDo, MainWindow.originator)
             Else
-                MainWindow.proxy.InsInst(cbSektor.SelectedItem("kod").ToString, tbMAtbBrOFI.Text, tbNaziv.Text, tbAdresa.Text, tbKonLice.Text, tbEMail.Text, tbTel.Text, tbDrustvoUprav.Text, tbIzvestuvac.Text, tbDatumOd.Text, tbDatumDo.Text, MainWindow.originator)
+                MainWindow.proxy.InsInst(cbSektor.SelectedItem("kod").ToString, tbMatBrOFI.Text, tbNaziv.Text, tbAdresa.Text, tbKonLice.Text, tbEMail.Text, tbTel.Text, tbDrustvoUprav.Text, tbIzvestuvac.Text, tbDatumOd.Text, tbDatumDo.Text, MainWindow.originator)
             End If
             RefreshGrid()
         End If
@@ -91,7 +91,7 @@ Partial Public Class ReportersWindow
             tbIzvestuvac.Text = dg.SelectedItem(8).ToString
             tbDatumOd.Text = dg.SelectedItem(10).ToString
             tbDatumDo.Text = dg.SelectedItem(11).ToString
-            tbMAtbBrOFI.Text = dg.SelectedItem(12).ToString
+            tbMatBrOFI.Text = dg.SelectedItem(12).ToString
             tbDrustvoUpravNaziv.Text = dg.SelectedItem(7).ToString
             tbIzvestuvacNaziv.Text = dg.SelectedItem(9).ToString
             cbSektor.Text = (Findsektor(Strings.Left(dg.SelectedItem(0).ToString, 7)))
@@ -115,7 +115,7 @@ Partial Public Class ReportersWindow
         Return MainWindow.proxy.FindSektor("", kod, MainWindow.originator)
     End Function
 
-    Private Sub tbPConfirm_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles tbPConfirm.Click
+    Private Sub btnPConfirm_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnPConfirm.Click
         lblContent.Content = ""
         ' Status 1 means approved and 2 rejected; with neither chosen nothing is written.
         If (rbNo.IsChecked = False And rbYes.IsChecked = False) Then
@@ -137,7 +137,7 @@ Partial Public Class ReportersWindow
 
     End Sub
 
-    Private Sub tbPDelete_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles tbPDelete.Click
+    Private Sub btnPDelete_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnPDelete.Click
         Dim w As New ConfirmDialog
         w.ShowDialog()
         If w.Yes = True Then
@@ -187,7 +187,7 @@ Partial Public Class ReportersWindow
         End If
     End Sub
 
-    Private Sub tbPCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles tbPCancel.Click
+    Private Sub btnPCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnPCancel.Click
         EMptyP()
     End Sub
 

@@ -9,7 +9,7 @@ Public Class VersionMessageWindow
     End Sub
     Dim verClient As String = ""
     Dim verSystem As String = ""
-    Dim pLoc As String = ""
+    Dim downloadUrl As String = ""
 
     Public Sub New(ByVal callerWindow As Window, ByVal _verClient As String, ByVal _verSystem As String)
         ' This call is required by the designer.
@@ -25,11 +25,11 @@ Public Class VersionMessageWindow
 
     Private Sub Window_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded
         ' The OFIweb key must exist, otherwise ToString on Nothing throws while loading.
-        pLoc = ConfigurationManager.AppSettings.Item("OFIweb").ToString
+        downloadUrl = ConfigurationManager.AppSettings.Item("OFIweb").ToString
         MessageLabel.Content = "Верзијата на " & "NorbeVio" & " (" & verClient & ") е РАЗЛИЧНА од последната верзија на " & "OFI системот" & " (" & verSystem & ")."
         ' Replaces the link set in XAML with the configured address; a relative or malformed value
         ' throws here.
-        DownloadLink.NavigateUri = New Uri(pLoc)
+        DownloadLink.NavigateUri = New Uri(downloadUrl)
         Me.WindowStartupLocation = WindowStartupLocation.CenterScreen
     End Sub
 
@@ -37,7 +37,7 @@ Public Class VersionMessageWindow
         DialogResult = True
         ' Setting DialogResult closes the window and works only when it was opened with
         ' ShowDialog.
-        Process.Start("IExplore", pLoc)
+        Process.Start("IExplore", downloadUrl)
     End Sub
 
     ''' <summary>
