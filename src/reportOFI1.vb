@@ -194,12 +194,12 @@ Public Class reportOFI1
             excO.Application.ActiveSheet.cells(i, 9).value = dt.Rows(j).Item(8).ToString()
             excO.Application.ActiveSheet.cells(i, 9).BorderAround(, Excel.XlBorderWeight.xlThin)
 
-            ' Column 10 is a row-type flag: "1" gets the first fill, any other value gets the
-            ' second fill and bold code and name.
+            ' Column 10 is a row-type flag: "1" gets a lavender fill, any other value a light blue
+            ' fill and bold code and name.
             If dt.Rows(j).Item(9) = "1" Then
-                excO.Application.ActiveSheet.Range("A" & i & ":I" & i).Interior.color = 16443110
+                excO.Application.ActiveSheet.Range("A" & i & ":I" & i).Interior.color = Excel.XlRgbColor.rgbLavender
             Else
-                excO.Application.ActiveSheet.Range("A" & i & ":I" & i).Interior.color = 15128749
+                excO.Application.ActiveSheet.Range("A" & i & ":I" & i).Interior.color = Excel.XlRgbColor.rgbLightBlue
                 excO.Application.ActiveSheet.Range("A" & i & ":B" & i).Font.Bold = True
             End If
 

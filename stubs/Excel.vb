@@ -317,3 +317,8 @@ End Enum
 Public Enum XlBorderWeight
     xlThin = 2
 End Enum
+
+Public Enum XlRgbColor
+    rgbLightBlue = 15128749
+    rgbLavender = 16443110
+End Enum
